@@ -19,7 +19,8 @@ Public Module TestRunner
 
     Public ReadOnly Dir As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly SJIS As Encoding = Encoding.GetEncoding("Shift_JIS")
-    Public Const TestDb As String = "Host=127.0.0.1;Port=5432;Database=h7633dk_test;Username=h7633dk;Password=h7633dk"
+    Public ReadOnly TestDb As String = "Host=127.0.0.1;Port=5432;Username=h7633dk;Password=h7633dk;Database=" &
+                                       If(Environment.GetEnvironmentVariable("H7633DK_TEST_DB"), "h7633dk_test")
 
     <STAThread>
     Public Function Main() As Integer
@@ -52,7 +53,7 @@ Public Module TestRunner
         Using p = Process.Start(psi)
             Dim err = p.StandardError.ReadToEndAsync()
             Dim out = p.StandardOutput.ReadToEndAsync()
-            If Not p.WaitForExit(180000) Then p.Kill() : output = "timed out" : Return False
+            If Not p.WaitForExit(90000) Then p.Kill() : output = "timed out" : Return False
             output = out.Result & err.Result
             Return p.ExitCode = 0 AndAlso Not output.Contains("FAIL:") AndAlso
                    (output.Contains("PASS") OrElse output.Contains("END-EXPECTED"))

@@ -70,7 +70,7 @@ Namespace Global.cntFkeyPanel86
             Me.Controls.Add(mlblMsg)
             Me.Controls.Add(mpbrFP)
             For ii = 1 To 24
-                mbtnFP(ii) = New Button With {.Tag = ii, .Size = New Size(64, 38), .TabStop = False,
+                mbtnFP(ii) = New Button With {.Tag = ii, .Size = New Size(64, 38), .TabStop = False, .Font = New Font(Me.Font.FontFamily, 7.5!),
                                               .Location = New Point(4 + ((ii - 1) Mod 12) * 66, 20 + ((ii - 1) \ 12) * 39)}
                 AddHandler mbtnFP(ii).Click, AddressOf btnFP_Click
                 Me.Controls.Add(mbtnFP(ii))

@@ -19,6 +19,16 @@ Namespace My
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.H7633DK.mFrmH7633DK
+            ' Mono ignores Close() on a disabled form, and a main form that closes inside the
+            ' print-range dialog's modal loop leaves the application's loop running. So the form is
+            ' enabled while it loads (its Load may close it), disabled again while its Shown handler
+            ' holds the dialog, and closed as its own code asks once that handler has returned.
+            Me.MainForm.Enabled = True
+            AddHandler Me.MainForm.Load, Sub() Me.MainForm.Enabled = False
+            AddHandler Me.MainForm.Shown, Sub()
+                                               Me.MainForm.Enabled = True
+                                               Me.MainForm.Close()
+                                           End Sub
         End Sub
 
     End Class
