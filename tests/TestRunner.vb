@@ -214,7 +214,11 @@ Public Module Ui
     End Function
 
     Private Function Internal(o As Object, field As String) As Object
-        Return o.GetType().GetField(field, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(o)
+        Dim t = o.GetType()
+        Do While t.GetField(field, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) Is Nothing
+            t = t.BaseType
+        Loop
+        Return t.GetField(field, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(o)
     End Function
 
     Private Function OpenOf(typeName As String) As Form
@@ -252,6 +256,11 @@ Public Module Ui
     Public Sub Key(f As Form, n As Integer)
         Dim k = CType(Keys.F1 + (n - 1) Mod 12, Keys) Or If(n > 12, Keys.Shift, Keys.None)
         Run(Sub() f.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, New Object() {New KeyEventArgs(k)}))
+    End Sub
+
+    ''' <summary>The same key, without waiting for what it starts (a key that opens a modal window).</summary>
+    Public Sub KeyNoWait(f As Form, n As Integer)
+        Run(Sub() f.BeginInvoke(Sub() Key(f, n)))
     End Sub
 
     ''' <summary>Says that the program is now expected to end the process itself.</summary>
