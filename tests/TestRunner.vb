@@ -214,7 +214,11 @@ Public Module Ui
     End Function
 
     Private Function Internal(o As Object, field As String) As Object
-        Return o.GetType().GetField(field, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(o)
+        Dim t = o.GetType()     ' private fields of a base class (FileDialog under SaveFileDialog) need its own type
+        Do While t.GetField(field, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) Is Nothing
+            t = t.BaseType
+        Loop
+        Return t.GetField(field, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(o)
     End Function
 
     Private Function OpenOf(typeName As String) As Form
