@@ -243,6 +243,8 @@ Partial Public Class mFrmH7633DK
         mstrCommand = VB.Command
         'XML画面設定読み込み
         Call subXml_画面定義_Read()
+        ' An unreadable definition closed the form, which released the DB objects used below.
+        If Me.IsDisposed Then End
 
         'システム情報の取得
         Call gobjSystm.subシステム_Clear_All()

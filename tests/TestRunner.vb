@@ -70,8 +70,15 @@ Public Module TestRunner
             Console.WriteLine("PASS")
             Return 0
         Catch ex As Exception
-            Dim e = If(TypeOf ex Is TargetInvocationException, ex.InnerException, ex)
-            Console.WriteLine("FAIL: " & e.ToString())
+            Dim e = ex
+            Do While TypeOf e Is TargetInvocationException AndAlso e.InnerException IsNot Nothing
+                e = e.InnerException
+            Loop
+            Console.WriteLine("FAIL: " & e.GetType().Name & ": " & e.Message)
+            Try
+                Console.WriteLine(e.StackTrace)
+            Catch
+            End Try
             Return 1
         End Try
     End Function
