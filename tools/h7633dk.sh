@@ -35,15 +35,15 @@ lpoptions -d PDF >/dev/null
 
 # --- X display ---
 export DISPLAY=${DISPLAY:-:99}
-if ! xdpyinfo -display "$DISPLAY" >/dev/null 2>&1 && ! pgrep -f "Xvfb $DISPLAY" >/dev/null; then
+if ! pgrep -f "Xvfb $DISPLAY" >/dev/null; then
   Xvfb "$DISPLAY" -screen 0 1280x1024x24 >/dev/null 2>&1 &
   sleep 2
 fi
 export MONO_IOMAP=all
 
 # --- build ---
-dotnet build -nologo -v q tests/H7633DK.Tests.vbproj -o out/tests >/dev/null
-dotnet build -nologo -v q src/H7633DK.vbproj -o out/app >/dev/null
+dotnet build -nologo -v q -clp:ErrorsOnly tests/H7633DK.Tests.vbproj -o out/tests
+dotnet build -nologo -v q -clp:ErrorsOnly src/H7633DK.vbproj -o out/app
 
 case "$mode" in
   test)  mono out/tests/H7633DK.Tests.exe ;;
