@@ -60,7 +60,7 @@ Public Module DialogTests
                            Run(Sub() dlg.txt委託From.Text = bad)
                            Equal("順位を設定してください。", Footer(dlg), "footer for rank " & bad)
                        Next
-                       Press(dlg, 5)
+                       KeyNoWait(dlg, 5)
                        WaitUntil(Function() Footer(dlg) = "入力エラーがあります。確認してください。", "message 17 in the footer")
                        Check(Run(Function() Application.OpenForms.OfType(Of H7633DK.mFrmRptPrint)().Count()) = 0, "no preview")
                        Key(dlg, 1)
@@ -88,7 +88,7 @@ Public Module DialogTests
         RunProgram(Sub()
                        Dim dlg = OpenForm(Of Frmプリント範囲)()
                        For Each typed In {"abc", "42"}
-                           Press(dlg, 13)
+                           KeyNoWait(dlg, 13)
                            Dim box = WaitFor(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = "Frm担当者入力"), "Frm担当者入力")
                            Run(Sub()
                                    box.Controls.Find("txt担当者", False)(0).Text = typed
@@ -119,11 +119,6 @@ Public Module DialogTests
     Private Function Footer(dlg As Frmプリント範囲) As String
         Return Run(Function() dlg.CntFP.Controls.OfType(Of Label)().First().Text)
     End Function
-
-    ''' <summary>A function key pressed without waiting for what it opens.</summary>
-    Private Sub Press(dlg As Form, n As Integer)
-        Run(Sub() dlg.BeginInvoke(New Action(Sub() Key(dlg, n))))
-    End Sub
 
     ''' <summary>Focuses item n's list button, clicks it, unticks line untick, closes with OK; returns
     ''' the lines as shown ("-" before an unticked one).</summary>

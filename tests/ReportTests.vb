@@ -32,13 +32,6 @@ Public Module ReportTests
         Return dlg
     End Function
 
-    ''' <summary>Presses a key without waiting for what it opens (modal windows, message boxes).</summary>
-    Private Function Press(dlg As Form, n As Integer) As Thread
-        Dim t As New Thread(Sub() Key(dlg, n)) With {.IsBackground = True}
-        t.Start()
-        Return t
-    End Function
-
     Private Function Footer(dlg As Frmプリント範囲) As String
         Return Run(Function() dlg.CntFP.mcntFPstrMsg)
     End Function
@@ -89,7 +82,7 @@ Public Module ReportTests
                                dlg.chk1_2.Checked = True
                                dlg.chk1_3.Checked = True
                            End Sub)
-                       Dim t = Press(dlg, 5), rpt = OpenForm(Of H7633DK.mFrmRptPrint)(), v = Ctl(Of Viewer)(rpt, "Viewer1"), pages = PageTexts(v)
+                       Dim t = KeyNoWait(dlg, 5), rpt = OpenForm(Of H7633DK.mFrmRptPrint)(), v = Ctl(Of Viewer)(rpt, "Viewer1"), pages = PageTexts(v)
                        Equal(4, pages.Count, "pages")
                        Shows(pages(0), "page 1", "|店舗　00001　本店|", "|ブランド|101|アルファ|102|ベータ|ブランド合計|月|日|発注|入庫|残数|入庫率|",
                              "|2026年|01月|　１～１０|10|4|6|40|1,500|600|900|0|0|0|0|0|0|10|4|6|40|1,500|600|900|１１～２０|", "|03月|", "|２１～月末|",
@@ -120,7 +113,7 @@ Public Module ReportTests
         Next
         RunProgram(Sub()
                        Dim dlg = Start()
-                       Dim t = Press(dlg, 5), rpt = OpenForm(Of H7633DK.mFrmRptPrint)(), v = Ctl(Of Viewer)(rpt, "Viewer1"), pages = PageTexts(v)
+                       Dim t = KeyNoWait(dlg, 5), rpt = OpenForm(Of H7633DK.mFrmRptPrint)(), v = Ctl(Of Viewer)(rpt, "Viewer1"), pages = PageTexts(v)
                        Equal(2, pages.Count, "pages")
                        Shows(pages(0), "page 1", "|店舗　00001　本店|", "|ブランド|101|アルファ|", "|108|銘柄108|月|日|")
                        Shows(pages(1), "page 2", "|店舗　00001　本店|", "|ブランド|109|銘柄109|ブランド合計|月|日|", "|合計|1|0|1|891|0|891|9|0|9|")
@@ -158,7 +151,7 @@ Public Module ReportTests
         File.Delete(pdf)
         RunProgram(Sub()
                        Dim dlg = Start()
-                       Dim t = Press(dlg, 7)
+                       Dim t = KeyNoWait(dlg, 7)
                        WaitUntil(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm"), "the save dialog")
                        Equal("ＰＤＦ作成中です。", Footer(dlg), "footer while asking")
                        Equal("|発注入庫残集計_H7633DK.PDF", SaveAs(pdf), "proposed name")
@@ -177,11 +170,11 @@ Public Module ReportTests
         File.Delete(txt)
         RunProgram(Sub()
                        Dim dlg = Start()
-                       Dim t = Press(dlg, 7)
+                       Dim t = KeyNoWait(dlg, 7)
                        SaveAs(Nothing)
                        Check(t.Join(10000), "cancel ends F7")
                        Equal("出力を中止しました。", Footer(dlg), "footer on cancel")
-                       t = Press(dlg, 7)
+                       t = KeyNoWait(dlg, 7)
                        SaveAs(txt)
                        Check(t.Join(10000), "a name without .pdf ends F7")
                        Equal("ＰＤＦファイル名（.pdf）を指定してください。", Footer(dlg), "footer for a name without .pdf")
@@ -197,7 +190,7 @@ Public Module ReportTests
         RunProgram(Sub()
                        Dim dlg = Start()
                        For Each k In {5, 6, 7}
-                           Dim t = Press(dlg, k)
+                           Dim t = KeyNoWait(dlg, k)
                            Equal("該当するデータがありません。", Message(), "F" & k)
                            Check(t.Join(10000), "F" & k & " opens no report window or save dialog")
                        Next

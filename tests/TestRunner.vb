@@ -265,10 +265,13 @@ Public Module Ui
         Run(Sub() f.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, New Object() {New KeyEventArgs(k)}))
     End Sub
 
-    ''' <summary>The same key, without waiting for what it starts (a key that opens a modal window).</summary>
-    Public Sub KeyNoWait(f As Form, n As Integer)
-        Run(Sub() f.BeginInvoke(Sub() Key(f, n)))
-    End Sub
+    ''' <summary>The same key, without waiting for what it starts (a key that opens a modal window);
+    ''' the thread returned ends when the key's work has ended.</summary>
+    Public Function KeyNoWait(f As Form, n As Integer) As Thread
+        Dim t As New Thread(Sub() Key(f, n)) With {.IsBackground = True}
+        t.Start()
+        Return t
+    End Function
 
     ''' <summary>Says that the program is now expected to end the process itself.</summary>
     Public Sub ExpectEnd()
