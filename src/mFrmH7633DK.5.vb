@@ -170,8 +170,8 @@ Partial Public Class mFrmH7633DK
         Dim j As Integer
 
         strMSG = ""
-        strMSG = strMSG & Replace(gFrmプリント範囲.gudt項目Data(3).mstrName, "*", " ") & ","
-        strMSG = strMSG & gFrmプリント範囲.txt日付From.Text
+        strMSG = strMSG & Replace(gFrmプリント範囲.gudt項目Data(2).mstrName, "*", " ") & ","
+        strMSG = strMSG & gFrmプリント範囲.txt年月From.Text
         If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strMSG) = True Then
             fncCSV_Write_Title = True
         Else
@@ -391,9 +391,9 @@ Partial Public Class mFrmH7633DK
                         curZUKEI_Syo(1) += CDec(dRow(strZUKEI))
 
                         strMSG = strMSG & Format(CInt(dRow(strHKOSU)), "0") & ","
-                        strMSG = strMSG & Format(CInt(dRow(strHUKEI)), "0") & ","
+                        strMSG = strMSG & Format(CDec(dRow(strHUKEI)), "0") & ","
                         strMSG = strMSG & Format(CInt(dRow(strSKOSU)), "0") & ","
-                        strMSG = strMSG & Format(CInt(dRow(strSUKEI)), "0") & ","
+                        strMSG = strMSG & Format(CDec(dRow(strSUKEI)), "0") & ","
                         ' The rate is S quantity over H quantity as a truncated percent. For
                         ' example, 7 and 3 give 233, and 1 and 3 give 33. It is left blank
                         ' when either value is zero or negative, which also avoids dividing by
@@ -404,7 +404,7 @@ Partial Public Class mFrmH7633DK
                             strMSG = strMSG & "" & ","
                         End If
                         strMSG = strMSG & Format(CInt(dRow(strZKOSU)), "0") & ","
-                        strMSG = strMSG & Format(CInt(dRow(strZUKEI)), "0") & ","
+                        strMSG = strMSG & Format(CDec(dRow(strZUKEI)), "0") & ","
 
                         ' After periods 3, 6 and 9 the month's subtotal block is written and
                         ' the month sums are cleared for the next month.

@@ -61,6 +61,7 @@ Public Module CsvTests
                    End Sub)
         Dim lines = ReadCsv(file)
         Equal("発注入庫残集計(H7633DK)", lines(0), "title")
+        Equal("未入庫 :,2026/01", lines(2), "condition line")
         Equal(95, lines(3).Split(","c).Length - 1, "fields of the month line")
         Check(lines(3).StartsWith(",,,月,2026年01月,") AndAlso lines(3).Contains(",2026年03月,"), "months: " & lines(3))
         Check(lines(5).StartsWith("店舗,店舗名称,ブランド,ブランド名称,発注(数量),発注(金額),入庫(数量),入庫(金額),入庫率,残数(数量),残数(金額),"), lines(5))
@@ -76,6 +77,60 @@ Public Module CsvTests
               "15,2250,9,1350,60,6,900,", lines(6), "store 1, brand 101")
         Check(lines(12).StartsWith("99999,店舗合計,999999998,その他計,10,1500,4,600,40,6,900,") AndAlso
               lines(12).EndsWith(",35,4250,9,1350,25,26,2900,"), "all stores below rank 1: " & lines(12))
+    End Sub
+
+    <Test>
+    Public Sub Closing_day_20_still_sums_the_three_calendar_months()
+        Prepare()
+        Sql("UPDATE SYSTM SET SIME = 20")
+        ThreeMonths()
+        Order(1, 101, 1, 20251225, 50, 0, 150)
+        Dim file = NewFile("sime.csv")
+        RunProgram(Sub()
+                       Dim dlg = Dialog("0")
+                       KeyNoWait(dlg, 8)
+                       SaveAs(file)
+                       WaitUntil(Function() dlg.CntFP.mcntFPstrMsg = "ＣＳＶ出力が終了しました。", "message 27")
+                       Key(dlg, 1)
+                   End Sub)
+        Dim lines = ReadCsv(file)
+        Check(lines(6).StartsWith("1,本店,101,") AndAlso lines(6).EndsWith(",15,2250,9,1350,60,6,900,"), "December left out: " & lines(6))
+        Check(lines(7).EndsWith(",20,2000,0,0,,20,2000,20,2000,0,0,,20,2000,20,2000,0,0,,20,2000,"), "March 21-31 in the last period: " & lines(7))
+    End Sub
+
+    <Test>
+    Public Sub Amounts_over_two_billion_are_written_in_full()
+        Prepare()
+        Order(1, 101, 1, 20260105, 2000, 0, 1500000)
+        Dim file = NewFile("large.csv")
+        RunProgram(Sub()
+                       Dim dlg = Dialog("0")
+                       KeyNoWait(dlg, 8)
+                       SaveAs(file)
+                       WaitUntil(Function() dlg.CntFP.mcntFPstrMsg = "ＣＳＶ出力が終了しました。", "message 27")
+                       Key(dlg, 1)
+                   End Sub)
+        Check(ReadCsv(file)(6).StartsWith("1,本店,101,アルファ,2000,3000000000,0,0,,2000,3000000000,"), "first period")
+    End Sub
+
+    <Test>
+    Public Sub Single_brand_field_without_To_box_picks_that_brand()
+        StartOnceAndEdit(Sub(x)
+                             SetField(x, "Xmlメーカー", 2, "0001")
+                             SetField(x, "Xmlメーカー", 12, "000000000")
+                         End Sub)
+        ResetDb()
+        ThreeMonths()
+        Dim file = NewFile("single.csv")
+        RunProgram(Sub()
+                       Dim dlg = Dialog("0")
+                       Run(Sub() dlg.txtメーカーFrom.Text = "102")
+                       KeyNoWait(dlg, 8)
+                       SaveAs(file)
+                       WaitUntil(Function() dlg.CntFP.mcntFPstrMsg = "ＣＳＶ出力が終了しました。", "message 27")
+                       Key(dlg, 1)
+                   End Sub)
+        Equal("1/本店/102/ベータ", DataKeys(ReadCsv(file)), "lines")
     End Sub
 
     <Test>

@@ -150,7 +150,7 @@ Public Module DialogTests
 
     ''' <summary>Lets the program write its default screen definition in a first start (a process
     ''' of its own), then edits that file.</summary>
-    Private Sub StartOnceAndEdit(edit As Action(Of XElement))
+    Friend Sub StartOnceAndEdit(edit As Action(Of XElement))
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Dir, "H7633DK.Tests.exe") & """") With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Dir}
         psi.EnvironmentVariables("H7633DK_TEST") = GetType(DialogTests).FullName & "." & NameOf(FirstStart)
@@ -173,7 +173,7 @@ Public Module DialogTests
     End Sub
 
     ''' <summary>Sets field i of a comma-separated definition row.</summary>
-    Private Sub SetField(x As XElement, row As String, i As Integer, value As String)
+    Friend Sub SetField(x As XElement, row As String, i As Integer, value As String)
         Dim f = x.Element(row).Value.Split(","c)
         f(i) = value
         x.Element(row).Value = String.Join(",", f)

@@ -211,6 +211,8 @@ Namespace Global.cls共通処理
                     Me.Controls.Add(New Label With {.Text = "～", .AutoSize = True, .Location = New Point(intX + 4, txtFrom.Top + 3)})
                     sub入力欄作成(txtTo, intI, strName & "To", intX + 24, .mlngInitTo, .mstrInitTo)
                     intX = txtTo.Right
+                Else
+                    txtTo.Text = CStr(.mlngInitTo)          '画面に出さない To も上限を持つ（呼出し側が読む）
                 End If
 
                 If .mintNoteFlag <> 0 Then

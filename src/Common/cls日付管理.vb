@@ -44,10 +44,9 @@ Namespace Global.cls共通処理
             Return dtm月
         End Function
 
-        ' 締め月の最終日
+        ' 締め月の最終日（旬は暦月で区切るので、締日に関わらず月末）
         Private Function fnc月末(ByVal dtm月 As Date) As Date
-            If fnc月末締め() Then Return dtm月.AddMonths(1).AddDays(-1)
-            Return New Date(dtm月.Year, dtm月.Month, mint締日)
+            Return dtm月.AddMonths(1).AddDays(-1)
         End Function
 
         Private Function fnc月末締め() As Boolean
