@@ -34,7 +34,17 @@ Public Module CsvTests
         Return file
     End Function
 
-    Private Function ReadCsv(file As String) As String()
+    ''' <summary>F8 in the dialog of Dialog(rank), after setup has worked it; saves as name and returns the lines written.</summary>
+    Private Function ExportCsv(name As String, rank As String, Optional setup As Action(Of Frmプリント範囲) = Nothing) As String()
+        Dim file = NewFile(name)
+        RunProgram(Sub()
+                       Dim dlg = Dialog(rank)
+                       If setup IsNot Nothing Then setup(dlg)
+                       KeyNoWait(dlg, 8)
+                       SaveAs(file)
+                       WaitUntil(Function() dlg.CntFP.mcntFPstrMsg = "ＣＳＶ出力が終了しました。", "message 27")
+                       Key(dlg, 1)
+                   End Sub)
         Return IO.File.ReadAllText(file, SJIS).Split({vbCrLf}, StringSplitOptions.None)
     End Function
 
@@ -47,19 +57,10 @@ Public Module CsvTests
     Public Sub F8_writes_the_periods_ranks_and_totals()
         Prepare()
         ThreeMonths()
-        Dim file = NewFile("f8.csv")
-        RunProgram(Sub()
-                       Dim dlg = Dialog("1")
-                       Run(Sub()
-                               dlg.chk1_2.Checked = True
-                               dlg.chk1_3.Checked = True
-                           End Sub)
-                       KeyNoWait(dlg, 8)
-                       SaveAs(file)
-                       WaitUntil(Function() dlg.CntFP.mcntFPstrMsg = "ＣＳＶ出力が終了しました。", "message 27")
-                       Key(dlg, 1)
-                   End Sub)
-        Dim lines = ReadCsv(file)
+        Dim lines = ExportCsv("f8.csv", "1", Sub(dlg) Run(Sub()
+                                                              dlg.chk1_2.Checked = True
+                                                              dlg.chk1_3.Checked = True
+                                                          End Sub))
         Equal("発注入庫残集計(H7633DK)", lines(0), "title")
         Equal("未入庫 :,2026/01", lines(2), "condition line")
         Equal(95, lines(3).Split(","c).Length - 1, "fields of the month line")
@@ -85,15 +86,7 @@ Public Module CsvTests
         Sql("UPDATE SYSTM SET SIME = 20")
         ThreeMonths()
         Order(1, 101, 1, 20251225, 50, 0, 150)
-        Dim file = NewFile("sime.csv")
-        RunProgram(Sub()
-                       Dim dlg = Dialog("0")
-                       KeyNoWait(dlg, 8)
-                       SaveAs(file)
-                       WaitUntil(Function() dlg.CntFP.mcntFPstrMsg = "ＣＳＶ出力が終了しました。", "message 27")
-                       Key(dlg, 1)
-                   End Sub)
-        Dim lines = ReadCsv(file)
+        Dim lines = ExportCsv("sime.csv", "0")
         Check(lines(6).StartsWith("1,本店,101,") AndAlso lines(6).EndsWith(",15,2250,9,1350,60,6,900,"), "December left out: " & lines(6))
         Check(lines(7).EndsWith(",20,2000,0,0,,20,2000,20,2000,0,0,,20,2000,20,2000,0,0,,20,2000,"), "March 21-31 in the last period: " & lines(7))
     End Sub
@@ -102,15 +95,7 @@ Public Module CsvTests
     Public Sub Amounts_over_two_billion_are_written_in_full()
         Prepare()
         Order(1, 101, 1, 20260105, 2000, 0, 1500000)
-        Dim file = NewFile("large.csv")
-        RunProgram(Sub()
-                       Dim dlg = Dialog("0")
-                       KeyNoWait(dlg, 8)
-                       SaveAs(file)
-                       WaitUntil(Function() dlg.CntFP.mcntFPstrMsg = "ＣＳＶ出力が終了しました。", "message 27")
-                       Key(dlg, 1)
-                   End Sub)
-        Check(ReadCsv(file)(6).StartsWith("1,本店,101,アルファ,2000,3000000000,0,0,,2000,3000000000,"), "first period")
+        Check(ExportCsv("large.csv", "0")(6).StartsWith("1,本店,101,アルファ,2000,3000000000,0,0,,2000,3000000000,"), "first period")
     End Sub
 
     <Test>
@@ -121,16 +106,8 @@ Public Module CsvTests
                          End Sub)
         ResetDb()
         ThreeMonths()
-        Dim file = NewFile("single.csv")
-        RunProgram(Sub()
-                       Dim dlg = Dialog("0")
-                       Run(Sub() dlg.txtメーカーFrom.Text = "102")
-                       KeyNoWait(dlg, 8)
-                       SaveAs(file)
-                       WaitUntil(Function() dlg.CntFP.mcntFPstrMsg = "ＣＳＶ出力が終了しました。", "message 27")
-                       Key(dlg, 1)
-                   End Sub)
-        Equal("1/本店/102/ベータ", DataKeys(ReadCsv(file)), "lines")
+        Dim lines = ExportCsv("single.csv", "0", Sub(dlg) Run(Sub() dlg.txtメーカーFrom.Text = "102"))
+        Equal("1/本店/102/ベータ", DataKeys(lines), "lines")
     End Sub
 
     <Test>
@@ -138,17 +115,11 @@ Public Module CsvTests
         Prepare()
         ThreeMonths()
         Order(2, 101, 2, 20260112, 7, 0, 100)
-        Dim file = NewFile("untick.csv")
-        RunProgram(Sub()
-                       Dim dlg = Dialog("0")
-                       Untick(Of Frmメーカー選択)(dlg, "btnItem8", "102 ベータ")
-                       Untick(Of Frm季節選択)(dlg, "btnItem19", "2 秋冬")
-                       KeyNoWait(dlg, 8)
-                       SaveAs(file)
-                       WaitUntil(Function() dlg.CntFP.mcntFPstrMsg = "ＣＳＶ出力が終了しました。", "message 27")
-                       Key(dlg, 1)
-                   End Sub)
-        Equal("1/本店/101/アルファ 2/駅前店/103/ガンマ", DataKeys(ReadCsv(file)), "lines")
+        Dim lines = ExportCsv("untick.csv", "0", Sub(dlg)
+                                                     Untick(Of Frmメーカー選択)(dlg, "btnItem8", "102 ベータ")
+                                                     Untick(Of Frm季節選択)(dlg, "btnItem19", "2 秋冬")
+                                                 End Sub)
+        Equal("1/本店/101/アルファ 2/駅前店/103/ガンマ", DataKeys(lines), "lines")
     End Sub
 
     ''' <summary>Focuses a free-choice button (the program loads its list), opens the list and unticks a line.</summary>
