@@ -22,18 +22,18 @@ Partial Public Class FrmH7633DK_設定
 
         'ファンクション情報(可変)の設定
         CntFP.mcntFPintF_FUNC(0) = True
-        CntFP.mcntFPintF_FUNC(1) = True
+        CntFP.mcntFPintF_FUNC(F終了) = True
 
-        CntFP.mcntFPstrL_NAME(1) = "F1"
-        CntFP.mcntFPstrB_NAME(1) = "終了"
-        CntFP.mcntFPcolBColor(1) = System.Drawing.Color.LightCoral
-        CntFP.mcntFPcolFColor(1) = System.Drawing.Color.Black
+        CntFP.mcntFPstrL_NAME(F終了) = "F1"
+        CntFP.mcntFPstrB_NAME(F終了) = "終了"
+        CntFP.mcntFPcolBColor(F終了) = System.Drawing.Color.LightCoral
+        CntFP.mcntFPcolFColor(F終了) = System.Drawing.Color.Black
 
-        CntFP.mcntFPintF_FUNC(3) = True
-        CntFP.mcntFPstrL_NAME(3) = "F3"
-        CntFP.mcntFPstrB_NAME(3) = "中止"
-        CntFP.mcntFPcolBColor(3) = System.Drawing.Color.LightPink
-        CntFP.mcntFPcolFColor(3) = System.Drawing.Color.Red
+        CntFP.mcntFPintF_FUNC(F中止) = True
+        CntFP.mcntFPstrL_NAME(F中止) = "F3"
+        CntFP.mcntFPstrB_NAME(F中止) = "中止"
+        CntFP.mcntFPcolBColor(F中止) = System.Drawing.Color.LightPink
+        CntFP.mcntFPcolFColor(F中止) = System.Drawing.Color.Red
 
         CntFP.mcntFPintF_FUNC(F実行) = True
         CntFP.mcntFPstrL_NAME(F実行) = "F12"

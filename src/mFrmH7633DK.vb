@@ -376,7 +376,7 @@ Partial Public Class mFrmH7633DK
 
 
             ' Copies flags 1 to 24, so mcntFPintF_FUNC and Fkey need at least 25 elements.
-            For Ret = 1 To 23 + 1
+            For Ret = 1 To 24
                 .Fkey(Ret) = .CntFP.mcntFPintF_FUNC(Ret)
             Next Ret
 
