@@ -92,7 +92,7 @@ Partial Public Class mFrmH7633DK
     Private mintBakGot_e As Integer
     Private mblnTenpoFree_Get As Boolean = False    '店舗フリー検索チェック用
     Private mblnMakerFree_Get As Boolean = False    'メーカーフリー検索チェック用
-    Private mblnkisetFree_Get As Boolean = False    '季節フリー検索チェック用
+    Private mblnKisetuFree_Get As Boolean = False    '季節フリー検索チェック用
 #End Region
 
 #Region "終了処理"
@@ -282,7 +282,7 @@ Partial Public Class mFrmH7633DK
             AddHandler .Frmプリント範囲_Chk2chg, AddressOf Me.gFrmプリント範囲_Chk2Chg
             AddHandler .Frmプリント範囲_Chk3chg, AddressOf Me.gFrmプリント範囲_Chk3Chg
 
-            Dim Ret As Integer
+            Dim ii As Integer
 
             .mstr画面定義_File = mstr画面定義_File
 
@@ -376,9 +376,9 @@ Partial Public Class mFrmH7633DK
 
 
             ' Copies flags 1 to 24, so mcntFPintF_FUNC and Fkey need at least 25 elements.
-            For Ret = 1 To 24
-                .Fkey(Ret) = .CntFP.mcntFPintF_FUNC(Ret)
-            Next Ret
+            For ii = 1 To 24
+                .Fkey(ii) = .CntFP.mcntFPintF_FUNC(ii)
+            Next ii
 
             Call .CntFP.cntsubFP_Disp(1)
 

@@ -571,32 +571,32 @@ Partial Public Class mFrmH7633DK
     ''' other five column pairs.
     ''' </summary>
     Private Sub SubMain_To_Print_GO(ByVal RowM As DataRow, ByRef RowP As DataRow, ByVal intPos As Integer, ByVal intI As Integer)
-        Dim strKey1, strKey2, strKey3 As String
-        Dim key1Hon, key2Hon, key3Hon As String
-        Dim key1Zai, key2Zai, key3Zai As String
-        Dim key1Zen, key2Zen, key3Zen As String
+        Dim strHKOSU, strSKOSU, strZKOSU As String
+        Dim strPrintHKOSU, strPrintSKOSU, strPrintZKOSU As String
+        Dim strPrintHUKEI, strPrintSUKEI, strPrintZUKEI As String
+        Dim strHUKEI, strSUKEI, strZUKEI As String
 
-        key1Hon = "HKOSU_" + Format(intPos, "00")
-        key2Hon = "SKOSU_" + Format(intPos, "00")
-        key3Hon = "ZKOSU_" + Format(intPos, "00")
-        key1Zai = "HUKEI_" + Format(intPos, "00")
-        key2Zai = "SUKEI_" + Format(intPos, "00")
-        key3Zai = "ZUKEI_" + Format(intPos, "00")
-        strKey1 = "HKOSU_" + Format(intI, "00")
-        strKey2 = "SKOSU_" + Format(intI, "00")
-        strKey3 = "ZKOSU_" + Format(intI, "00")
-        key1Zen = "HUKEI_" + Format(intI, "00")
-        key2Zen = "SUKEI_" + Format(intI, "00")
-        key3Zen = "ZUKEI_" + Format(intI, "00")
+        strPrintHKOSU = "HKOSU_" + Format(intPos, "00")
+        strPrintSKOSU = "SKOSU_" + Format(intPos, "00")
+        strPrintZKOSU = "ZKOSU_" + Format(intPos, "00")
+        strPrintHUKEI = "HUKEI_" + Format(intPos, "00")
+        strPrintSUKEI = "SUKEI_" + Format(intPos, "00")
+        strPrintZUKEI = "ZUKEI_" + Format(intPos, "00")
+        strHKOSU = "HKOSU_" + Format(intI, "00")
+        strSKOSU = "SKOSU_" + Format(intI, "00")
+        strZKOSU = "ZKOSU_" + Format(intI, "00")
+        strHUKEI = "HUKEI_" + Format(intI, "00")
+        strSUKEI = "SUKEI_" + Format(intI, "00")
+        strZUKEI = "ZUKEI_" + Format(intI, "00")
 
         ' CDec throws on DBNull, so every quantity and amount column in both tables must hold a
         ' number, including a new print row before its first addition.
-        RowP(key1Hon) = CDec(RowP(key1Hon)) + CDec(RowM(strKey1))
-        RowP(key2Hon) = CDec(RowP(key2Hon)) + CDec(RowM(strKey2))
-        RowP(key3Hon) = CDec(RowP(key3Hon)) + CDec(RowM(strKey3))
-        RowP(key1Zai) = CDec(RowP(key1Zai)) + CDec(RowM(key1Zen))
-        RowP(key2Zai) = CDec(RowP(key2Zai)) + CDec(RowM(key2Zen))
-        RowP(key3Zai) = CDec(RowP(key3Zai)) + CDec(RowM(key3Zen))
+        RowP(strPrintHKOSU) = CDec(RowP(strPrintHKOSU)) + CDec(RowM(strHKOSU))
+        RowP(strPrintSKOSU) = CDec(RowP(strPrintSKOSU)) + CDec(RowM(strSKOSU))
+        RowP(strPrintZKOSU) = CDec(RowP(strPrintZKOSU)) + CDec(RowM(strZKOSU))
+        RowP(strPrintHUKEI) = CDec(RowP(strPrintHUKEI)) + CDec(RowM(strHUKEI))
+        RowP(strPrintSUKEI) = CDec(RowP(strPrintSUKEI)) + CDec(RowM(strSUKEI))
+        RowP(strPrintZUKEI) = CDec(RowP(strPrintZUKEI)) + CDec(RowM(strZUKEI))
 
     End Sub
 

@@ -9,17 +9,15 @@ Partial Public Class mFrmH7633DK
 
         Dim intRow As Integer
         Dim intLank As Integer
-        Dim intPG, intBAK_PG, intMAKER As Integer
+        Dim intTenpo, intBTenpo, intMAKER As Integer
         Dim prowWORK As DataRow
         Dim ProwM As DataRow
-        Dim i_str() As Object
+        Dim objKey(1) As Object
         Dim strSort As String
         Dim dataView_m, dataView_w As DataView
         Dim dTbl As DataTable
 
         strSort = " TENPO ,UKEI Desc , KOSU Desc "
-
-        ReDim i_str(1)
 
         dataView_m = gdtbMain.DefaultView
         ' Clone copies the columns and key but no rows, so the sorted order comes only from the
@@ -38,19 +36,19 @@ Partial Public Class mFrmH7633DK
 
         gdtbWork = dTbl
 
-        intBAK_PG = 0
+        intBTenpo = 0
         For intRow = 0 To gdtbWork.Rows.Count - 1
             prowWORK = gdtbWork.Rows(intRow)
-            intPG = CInt(prowWORK.Item("TENPO"))
+            intTenpo = CInt(prowWORK.Item("TENPO"))
 
             ' Ranks restart only when TENPO changes, which works because the sort above made each
             ' store's rows contiguous. Within a store, rank 1 is the highest UKEI, with KOSU
             ' breaking ties.
-            If intPG <> intBAK_PG Then intLank = 0
+            If intTenpo <> intBTenpo Then intLank = 0
             intLank = intLank + 1
             prowWORK.Item("LANK") = intLank
 
-            intBAK_PG = intPG
+            intBTenpo = intTenpo
         Next
 
         dataView_w = gdtbWork.DefaultView
@@ -80,11 +78,11 @@ Partial Public Class mFrmH7633DK
                 ' store under maker code 999999998.
                 intMAKER = 999999998
                 'ここに計が必要な時の処理
-                i_str(0) = CInt(prowWORK.Item("TENPO"))
-                i_str(1) = intMAKER       ' メーカーコードつき
+                objKey(0) = CInt(prowWORK.Item("TENPO"))
+                objKey(1) = intMAKER       ' メーカーコードつき
 
                 'メーカー　毎の小計
-                ProwM = gdtbMain.Rows.Find(i_str)
+                ProwM = gdtbMain.Rows.Find(objKey)
                 If ProwM Is Nothing Then
                     '文字システム小計追加
                     ProwM = gdtbMain.NewRow()
@@ -112,10 +110,10 @@ Partial Public Class mFrmH7633DK
             intMAKER = 999999999
 
             '全計
-            i_str(0) = CInt(prowWORK.Item("TENPO"))
-            i_str(1) = intMAKER        ' メーカーコードつき
+            objKey(0) = CInt(prowWORK.Item("TENPO"))
+            objKey(1) = intMAKER        ' メーカーコードつき
 
-            ProwM = gdtbMain.Rows.Find(i_str)
+            ProwM = gdtbMain.Rows.Find(objKey)
             If ProwM Is Nothing Then
 
                 '文字システム小計追加
@@ -149,26 +147,26 @@ Partial Public Class mFrmH7633DK
     Private Sub subData_Syori_main(ByRef RowM As DataRow, ByVal RowW As DataRow)
 
         Dim intLOOP As Integer
-        Dim strWK, strWKS As String
-        Dim strKEIH, strKEIS As String
-        Dim strZEN, strZENK As String
+        Dim strHKOSU, strSKOSU As String
+        Dim strHUKEI, strSUKEI As String
+        Dim strZKOSU, strZUKEI As String
 
         For intLOOP = 1 To 9
             ' データの数量、金額加算  -- START
-            strWK = "HKOSU_" + Format(intLOOP, "00")
-            strWKS = "SKOSU_" + Format(intLOOP, "00")
-            strZEN = "ZKOSU_" + Format(intLOOP, "00")
-            strKEIH = "HUKEI_" + Format(intLOOP, "00")
-            strKEIS = "SUKEI_" + Format(intLOOP, "00")
-            strZENK = "ZUKEI_" + Format(intLOOP, "00")
+            strHKOSU = "HKOSU_" + Format(intLOOP, "00")
+            strSKOSU = "SKOSU_" + Format(intLOOP, "00")
+            strZKOSU = "ZKOSU_" + Format(intLOOP, "00")
+            strHUKEI = "HUKEI_" + Format(intLOOP, "00")
+            strSUKEI = "SUKEI_" + Format(intLOOP, "00")
+            strZUKEI = "ZUKEI_" + Format(intLOOP, "00")
 
             ' A DBNull in either row makes CDec throw here.
-            RowM(strWK) = CDec(RowM(strWK)) + CDec(RowW(strWK))
-            RowM(strKEIH) = CDec(RowM(strKEIH)) + CDec(RowW(strKEIH))
-            RowM(strWKS) = CDec(RowM(strWKS)) + CDec(RowW(strWKS))
-            RowM(strKEIS) = CDec(RowM(strKEIS)) + CDec(RowW(strKEIS))
-            RowM(strZEN) = CDec(RowM(strZEN)) + CDec(RowW(strZEN))
-            RowM(strZENK) = CDec(RowM(strZENK)) + CDec(RowW(strZENK))
+            RowM(strHKOSU) = CDec(RowM(strHKOSU)) + CDec(RowW(strHKOSU))
+            RowM(strHUKEI) = CDec(RowM(strHUKEI)) + CDec(RowW(strHUKEI))
+            RowM(strSKOSU) = CDec(RowM(strSKOSU)) + CDec(RowW(strSKOSU))
+            RowM(strSUKEI) = CDec(RowM(strSUKEI)) + CDec(RowW(strSUKEI))
+            RowM(strZKOSU) = CDec(RowM(strZKOSU)) + CDec(RowW(strZKOSU))
+            RowM(strZUKEI) = CDec(RowM(strZUKEI)) + CDec(RowW(strZUKEI))
         Next
     End Sub
 
@@ -419,9 +417,9 @@ Partial Public Class mFrmH7633DK
                     mblnMakerFree_Get = True
 
                 Case 105 '  季節
-                    If mblnkisetFree_Get = True Then Exit Sub
+                    If mblnKisetuFree_Get = True Then Exit Sub
                     .Sub季節自由選択()
-                    mblnkisetFree_Get = True
+                    mblnKisetuFree_Get = True
             End Select
 
         End With
