@@ -93,8 +93,6 @@ Partial Public Class FrmH7633DK_設定
 
     Private Sub sub処理開始()
 
-        Dim intInDate As Integer
-
         'パスワード入力
         gobjPassWord.ShowDialog()
 

@@ -48,7 +48,6 @@ Partial Public Class mFrmH7633DK
     ''' </summary>
     Private Sub subＣＳＶ書出処理()
 
-        Dim strFileName As String
         Dim intStatus As Integer
 
         With gobjCommDB
@@ -77,7 +76,6 @@ Partial Public Class mFrmH7633DK
 
         '***　ＣＳＶ書き込み処理 ***
         gobjCommDB.pfcCSV_Write_Main()
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
         intStatus = gobjCommDB.mintCSV_Write_Status
 
         Select Case intStatus

@@ -286,18 +286,14 @@ Partial Public Class mFrmH7633DK
 
             .mstr画面定義_File = mstr画面定義_File
 
-            ReDim .gudtCommandData(gudtCommandData.Length)
             ' Array assignment shares the same instance, so changes the dialog makes to these
-            ' arrays are visible here too. The array allocated by the ReDim above is replaced.
+            ' arrays are visible here too.
             .gudtCommandData = gudtCommandData
 
-            ReDim .gudtチェックボックス項目Data(gudtチェックボックス項目Data.Length)
             .gudtチェックボックス項目Data = gudtチェックボックス項目Data
 
-            ReDim .gudtラジオボックス項目Data(gudtラジオボックス項目Data.Length)
             .gudtラジオボックス項目Data = gudtラジオボックス項目Data
 
-            ReDim .gudt項目Data(gudt項目Data.Length)
             .gudt項目Data = gudt項目Data
 
             'ヘッダー名称展開

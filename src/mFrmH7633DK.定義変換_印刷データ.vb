@@ -13,7 +13,6 @@ Partial Public Class mFrmH7633DK
     '   機能資料項目定義変換処理（
 
     Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim I As Integer
 
         ' strData(0) is not read, and a record needs 39 fields (0 to 38). From index 7 there are
         ' eight groups of flag, X, Y and caption. CBool makes any nonzero flag true.

@@ -71,7 +71,6 @@ Partial Public Class mFrmH7633DK
     Private Sub subData_Syori_発注(ByVal dROW As DataRow)
 
         Dim intTenpo As Integer
-        Dim intType As Integer
 
         intTenpo = CInt(dROW("TENPO"))
 
@@ -471,8 +470,6 @@ Partial Public Class mFrmH7633DK
     Private Function subPDFFile_Out() _
                             As Integer
 
-        Dim strFilePath As String                           'ファイルパス
-        Dim strFileName As String                           'ファイル名称
         Dim intSts As Integer                               'ステータス
 
         '----------------------------------------------
@@ -486,7 +483,6 @@ Partial Public Class mFrmH7633DK
 
         '既にファイルが存在している場合、削除するかメッセージ表示する
         gobjCommDB.pfcCSV_Write_Main()
-        strFilePath = gobjCommDB.mstrCSV_Write_File_Name
         intSts = gobjCommDB.mintCSV_Write_Status
 
         'ファイルパスが設定されていない場合
