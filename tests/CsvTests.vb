@@ -1,7 +1,7 @@
 Option Strict Off
 Imports cls共通処理
 
-''' <summary>Issue: aggregation and CSV output (F8).</summary>
+''' <summary>Aggregation and CSV output (F8).</summary>
 Public Module CsvTests
 
     ReadOnly OutDir As String = Path.Combine(Path.GetTempPath(), "h7633dk_csv")

@@ -2,7 +2,7 @@ Option Strict Off
 Imports System.Drawing
 Imports cls共通処理
 
-''' <summary>Issue: the print-range dialog — fields, groups, input checks, free-choice lists, keys, staff number.</summary>
+''' <summary>The print-range dialog — fields, groups, input checks, free-choice lists, keys, staff number.</summary>
 Public Module DialogTests
 
     <Test>

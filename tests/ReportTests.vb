@@ -5,7 +5,7 @@ Imports cls共通処理
 Imports GrapeCity.ActiveReports
 Imports GrapeCity.ActiveReports.Extensibility
 
-''' <summary>Issue: report — preview (F5), print (F6), PDF (F7) of the store pages.</summary>
+''' <summary>Report — preview (F5), print (F6), PDF (F7) of the store pages.</summary>
 Public Module ReportTests
 
     ''' <summary>Collects the texts a report page draws, in drawing order, as "|a|b|…|".</summary>

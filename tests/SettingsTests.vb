@@ -1,7 +1,7 @@
 Option Strict Off
 Imports cls共通処理
 
-''' <summary>Issue: settings dialog (Shift+F5) and the screen-definition file.</summary>
+''' <summary>Settings dialog (Shift+F5) and the screen-definition file.</summary>
 Public Module SettingsTests
 
     ''' <summary>Shift+F5 on the dialog, then the given number typed into the password box.</summary>

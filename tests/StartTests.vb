@@ -1,7 +1,7 @@
 Option Strict Off
 Imports cls共通処理
 
-''' <summary>Issue: build and start — the program opens its print-range dialog.</summary>
+''' <summary>Build and start — the program opens its print-range dialog.</summary>
 Public Module StartTests
 
     <Test>
