@@ -523,9 +523,7 @@ Partial Public Class mFrmH7633DK
                                 objRpt = Nothing
                             End If
                         Else
-                            With gobjCommDB
-                                gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
-                            End With
+                            gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
                             .CntFP.cntsubFP_Disp(5)
                         End If
 
