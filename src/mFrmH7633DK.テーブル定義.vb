@@ -1,13 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports GrapeCity.ActiveReports
-Imports GrapeCity.ActiveReports.Document
-Imports GrapeCity.ActiveReports.Extensibility
-Imports System.ComponentModel
-Imports System.Data.SqlClient
-Imports System.Math
-
 Partial Public Class mFrmH7633DK
     Inherits System.Windows.Forms.Form
     '============================================================================

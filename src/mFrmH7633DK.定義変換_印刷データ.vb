@@ -1,10 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Drawing.Printing
-Imports GrapeCity.ActiveReports
-Imports GrapeCity.ActiveReports.Export.Pdf
-
 Partial Public Class mFrmH7633DK
 	Inherits System.Windows.Forms.Form
 

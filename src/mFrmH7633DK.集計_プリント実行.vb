@@ -2,13 +2,6 @@ Option Strict On
 
 Imports Microsoft.VisualBasic
 Imports System.Data
-Imports System.Data.OleDb
-Imports GrapeCity.ActiveReports
-Imports GrapeCity.ActiveReports.Export.Pdf.Section
-Imports clsCommDB
-Imports cls共通処理
-Imports System.Runtime.InteropServices
-
 
 Partial Public Class mFrmH7633DK
     Inherits System.Windows.Forms.Form
