@@ -192,22 +192,22 @@ Partial Public Class mFrmH7633DK
 #Region "Subtotal Rep Maker"
     Private Sub subgdtbmain_To_gdtbPrint()
         Dim dtvData As DataView
-        Dim dtbaka As DataTable
+        Dim dtbMain As DataTable
         Dim dtvPrint As DataView
         Dim dtbPrint As DataTable
         Dim drvData As DataRowView
 
         dtvData = gdtbMain.DefaultView
-        dtbaka = gdtbMain.Clone
+        dtbMain = gdtbMain.Clone
         ' A sorted view does not reorder the table's Rows, so the rows are copied into a clone in
         ' store and rank order. SubWorkMaker_Create walks Rows by index, and that order decides
         ' which supplier lands on which page and position.
         dtvData.Sort = "TENPO , LANK "          '2009/12/13 "CODE" ⇒ "LANK"
         For Each drvData In dtvData
-            dtbaka.ImportRow(drvData.Row)
+            dtbMain.ImportRow(drvData.Row)
         Next
         gdtbMain.Clear()
-        gdtbMain = dtbaka
+        gdtbMain = dtbMain
 
         ' The order matters: work rows must exist and carry PAGE and POS before print rows are
         ' made per page and filled by position.
